@@ -1,0 +1,28 @@
+Imports System.IO
+
+<Trait("Category", "Viewer")>
+Public Class AlertTests
+
+    <Fact>
+    Sub ADistressMessageIsSpokenAtMostOnceIn120Seconds()
+        Dim base = NewBase()
+        Msg(base, "261215120000_D_POR_0001_01.txt", "MAYDAY")
+        Dim said As New StringWriter()
+        Dim console = System.Console.Out
+        System.Console.SetOut(said)
+        Try
+            Using f = Open(base)
+                Assert.Equal("Distress message received." & Environment.NewLine, said.ToString)
+                Msg(base, "261215120500_D_POR_0002_01.txt", "MAYDAY RELAY")
+                ' The last alert's time is kept in whole seconds; a rescan within the same rounded
+                ' second reads as a new day.
+                Threading.Thread.Sleep(1000)
+                Tick(f)
+                Assert.Contains("MAYDAY RELAY", f.txtAlerts.Text)
+            End Using
+        Finally
+            System.Console.SetOut(console)
+        End Try
+        Assert.Equal("Distress message received." & Environment.NewLine, said.ToString)
+    End Sub
+End Class
