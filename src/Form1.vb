@@ -130,7 +130,7 @@ Public Class Form1
         If bOwner Then
             ' The argument form is "local path,remote URL", which the workers split at the first
             ' comma. Each remote file is overwritten with no_msgs.txt when the day folder changes.
-            strStart = "c:/WinSTD-c-demo/FTP/no_msgs.txt," & strFTPurl
+            strStart = "c:/WinSTD-C-demo/FTP/no_msgs.txt," & strFTPurl
 
             ' bFinishStart is still False during the checkFiles call in Form1_Load, so no upload
             ' runs before the form is up.
