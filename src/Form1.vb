@@ -135,14 +135,19 @@ Public Class Form1
             ' bFinishStart is still False during the checkFiles call in Form1_Load, so no upload
             ' runs before the form is up.
             If bFinishStart Then
-                BackgroundWorker1.RunWorkerAsync(strStart & "web/inmarsat/inmarsat_distress.txt")
-                BackgroundWorker2.RunWorkerAsync(strStart & "web/inmarsat/inmarsat_sar.txt")
-                BackgroundWorker3.RunWorkerAsync(strStart & "web/inmarsat/inmarsat_urgency.txt")
-                BackgroundWorker4.RunWorkerAsync(strStart & "web/inmarsat/inmarsat_safety.txt")
-                ' Blocks the UI thread for 4 s to give these uploads time to end before doFTP,
-                ' later in the same checkFiles call, reuses the same workers. RunWorkerAsync on a
-                ' busy worker raises InvalidOperationException.
-                Threading.Thread.Sleep(4000)
+                Try
+                    BackgroundWorker1.RunWorkerAsync(strStart & "web/inmarsat/inmarsat_distress.txt")
+                    BackgroundWorker2.RunWorkerAsync(strStart & "web/inmarsat/inmarsat_sar.txt")
+                    BackgroundWorker3.RunWorkerAsync(strStart & "web/inmarsat/inmarsat_urgency.txt")
+                    BackgroundWorker4.RunWorkerAsync(strStart & "web/inmarsat/inmarsat_safety.txt")
+                    ' Blocks the UI thread for 4 s to give these uploads time to end before
+                    ' doFTP, later in the same checkFiles call, reuses the same workers.
+                    ' RunWorkerAsync on a busy worker raises InvalidOperationException, which skips
+                    ' the rest here.
+                    Threading.Thread.Sleep(4000)
+                Catch ex As Exception
+                    ToolStripStatusLabel1.Text = "Background worker busy"
+                End Try
             End If
         End If
     End Sub
@@ -218,8 +223,9 @@ Public Class Form1
                 If Date.UtcNow.Minute > 0 Then
                     ' The timer goes off before the modal box because Windows Forms timer ticks
                     ' keep arriving while a message box is open and would stack further boxes. It
-                    ' stays off until cmdResumeAuto_Click runs.
+                    ' stays off until the Resume Auto button, shown here, is clicked.
                     Timer1.Enabled = False
+                    cmdResumeAuto.Visible = True
                     MessageBox.Show(ex.Message & Environment.NewLine & "Select correct directory.")       'disable timer losing access to web
                 End If
             Else
@@ -326,8 +332,8 @@ Public Class Form1
                 For Each fileName As System.IO.FileInfo In ardirectoryEntries
                     Try
                         ' The first cell holds i, and cells 3 and 4 are then set through Rows(i).
-                        ' i must therefore equal the number of rows added so far, and it is only
-                        ' advanced after the file is read.
+                        ' i must therefore equal the number of rows added so far, and it advances
+                        ' once per file, also when reading the file fails.
                         DataGridView1.Rows.Add(New String() {i, fileName.Name.ToString})
                         DataGridView1.Rows(i).Cells(3).Value = fileName.Length.ToString
                         DataGridView1.Rows(i).Cells(4).Value = fileName.CreationTime.ToString
@@ -343,9 +349,9 @@ Public Class Form1
                         Else
                             DataGridView1.Rows(i).Cells(2).Value = 0
                         End If
-                        i = i + 1
                     Catch ex As Exception
                     End Try
+                    i = i + 1
 
                     Try
                         intFoundUrgency = InStr(fileName.Name.ToString, "_U_")
@@ -483,10 +489,9 @@ Public Class Form1
                 Next
                 intOldFileCount = intNewFileCount
                 ' The counts are rebuilt from zero on every rescan and compared with the totals
-                ' kept in the intOld fields. intOldDistCnt only advances in the FTP branch below.
-                ' Without uploads, any rescan that accepts a distress file speaks again, limited
-                ' only by the 120 s gap.
-                If intDistCnt > intOldDistCnt Then
+                ' kept in the intOld fields, and for the spoken alert in intMaxDistress. A
+                ' distress message that arrives within 120 s of the last alert is not spoken.
+                If intDistCnt > intMaxDistress Then
                     Dim sapiVoice
                     ' Seconds since local midnight restart at 0 each day, so a negative difference
                     ' resets the last announcement. If the last one was at 86,350 s and it is now
@@ -501,42 +506,39 @@ Public Class Form1
                         sapiVoice.speak("Distress message received.")
                         lngLastAnnc = Date.Now.TimeOfDay.TotalSeconds
                     End If
+                    intMaxDistress = intDistCnt
                 End If
                 If bOwner Then
                     If chkFTP.Checked Then
                         If bFoundDistress Then
                             ' An upload happens only when a category's count grew since the last
-                            ' upload that day. A lower count, as after lowering the missing
+                            ' upload started that day. A lower count, as after lowering the missing
                             ' threshold, neither uploads nor lowers the stored total.
                             If intDistCnt > intOldDistCnt Then
                                 Dim strxx As String = "c:/WinSTD-C-demo/FTP/inmarsat_distress.txt"
                                 addUpdateTime(strxx)
-                                doFTP(strxx, "web/inmarsat/inmarsat_distress.txt")
-                                intOldDistCnt = intDistCnt
+                                If doFTP(strxx, "web/inmarsat/inmarsat_distress.txt") Then intOldDistCnt = intDistCnt
                             End If
                         End If
                         If bFoundSar Then
                             If intSarCnt > intOldSarCnt Then
                                 Dim strxx As String = "c:/WinSTD-C-demo/FTP/inmarsat_sar.txt"
                                 addUpdateTime(strxx)
-                                doFTP(strxx, "web/inmarsat/inmarsat_sar.txt")
-                                intOldSarCnt = intSarCnt
+                                If doFTP(strxx, "web/inmarsat/inmarsat_sar.txt") Then intOldSarCnt = intSarCnt
                             End If
                         End If
                         If bFoundUrgency Then
                             If intUrgCnt > intOldUrgCnt Then
                                 Dim strxx As String = "c:/WinSTD-C-demo/FTP/inmarsat_urgency.txt"
                                 addUpdateTime(strxx)
-                                doFTP(strxx, "web/inmarsat/inmarsat_urgency.txt")
-                                intOldUrgCnt = intUrgCnt
+                                If doFTP(strxx, "web/inmarsat/inmarsat_urgency.txt") Then intOldUrgCnt = intUrgCnt
                             End If
                         End If
                         If bFoundSafety Then
                             If intSafeCnt > intOldSafeCnt Then
                                 Dim strxx As String = "c:/WinSTD-C-demo/FTP/inmarsat_safety.txt"
                                 addUpdateTime(strxx)
-                                doFTP(strxx, "web/inmarsat/inmarsat_safety.txt")
-                                intOldSafeCnt = intSafeCnt
+                                If doFTP(strxx, "web/inmarsat/inmarsat_safety.txt") Then intOldSafeCnt = intSafeCnt
                             End If
 
                         End If
@@ -615,27 +617,32 @@ Public Class Form1
     End Sub
 
     Private Sub DataGridView1_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellClick
-        Dim index As Integer
-        index = DataGridView1.CurrentRow.Index
-        Dim fileName As String = DataGridView1.Item(1, index).Value.ToString() 'cast to string
-        Dim Linecontents As String
-        lblDir.Text = ""
-        txtAlerts.Clear()
-        cmdResumeAuto.Visible = True
-        ' The timer stays off so a tick does not replace the shown message. cmdResumeAuto_Click
-        ' turns it back on.
-        Timer1.Enabled = False
-        Dim result As String = strDir & fileName
-        Dim reader As New StreamReader(result)
-        Do
-            Linecontents = reader.ReadLine
-            ' In VB, comparing a String to Nothing with = is also true for an empty string, so
-            ' blank lines are not copied. The loop itself ends only at end of file.
-            If Not Linecontents = Nothing Then
-                txtAlerts.AppendText(Linecontents & vbCrLf)
-            End If
-        Loop Until Linecontents Is Nothing
-        reader.Close()
+        Try
+            Dim index As Integer
+            index = DataGridView1.CurrentRow.Index
+            Dim fileName As String = DataGridView1.Item(1, index).Value.ToString() 'cast to string
+            Dim Linecontents As String
+            lblDir.Text = ""
+            txtAlerts.Clear()
+            cmdResumeAuto.Visible = True
+            ' The timer stays off so a tick does not replace the shown message. cmdResumeAuto_Click
+            ' turns it back on.
+            Timer1.Enabled = False
+            Dim result As String = strDir & fileName
+            Dim reader As New StreamReader(result)
+            Do
+                Linecontents = reader.ReadLine
+                ' In VB, comparing a String to Nothing with = is also true for an empty string, so
+                ' blank lines are not copied. The loop itself ends only at end of file.
+                If Not Linecontents = Nothing Then
+                    txtAlerts.AppendText(Linecontents & vbCrLf)
+                End If
+            Loop Until Linecontents Is Nothing
+            reader.Close()
+        Catch ex As Exception
+            ' A click on the empty last row or on a file that is gone shows the error.
+            ToolStripStatusLabel1.Text = ex.Message
+        End Try
     End Sub
 
     Private Sub cmdResumeAuto_Click(sender As Object, e As EventArgs) Handles cmdResumeAuto.Click
@@ -650,8 +657,12 @@ Public Class Form1
         Timer1.Enabled = True
     End Sub
 
-    Public Sub doFTP(ByVal strFileIn As String, ByVal strFileDest As String)
+    ''' <summary>
+    ''' Starts the upload of strFileIn and returns True, or returns False when none started.
+    ''' </summary>
+    Public Function doFTP(ByVal strFileIn As String, ByVal strFileDest As String) As Boolean
         Dim strReturn As String
+        doFTP = False
         If bOwner Then
             If My.Computer.Network.IsAvailable Then
                 ' When the network is reported unavailable, bServerAlive keeps its previous value.
@@ -676,17 +687,18 @@ Public Class Form1
                     If strFileIn.Contains("safety") Then
                         BackgroundWorker4.RunWorkerAsync(strReturn)
                     End If
+                    doFTP = True
                 Catch ex As Exception
                     ' Reached when the category's worker is still running, because RunWorkerAsync
-                    ' raises on a busy worker. The caller has already advanced its stored count,
-                    ' so this upload is not retried until the count grows again.
+                    ' raises on a busy worker. The caller keeps its stored count, so the next
+                    ' rebuild tries this upload again.
                     ToolStripStatusLabel1.Text = "Background worker busy"
                 End Try
             Else
                 ToolStripStatusLabel1.Text = " No internet connection detected"
             End If
         End If
-    End Sub
+    End Function
     Private Function fnPingPoll(ByVal strUrl As String)
         ' try a ping poll
         bServerAlive = True
@@ -701,9 +713,10 @@ Public Class Form1
                 End If
                 ' Minutes since local midnight. A ping is sent at most once a minute, and
                 ' otherwise the last result is reused. With the last ping at 600.0, a call at
-                ' 600.5 reuses it, and one after 601.0 pings again.
+                ' 600.5 reuses it, and one after 601.0 pings again. After midnight the count
+                ' restarts below the last ping, which also pings again.
                 sglTime = Date.Now.TimeOfDay.TotalSeconds / 60
-                If sglTime > sglLastPing + 1 Then
+                If sglTime > sglLastPing + 1 Or sglTime < sglLastPing Then
                     bServerAlive = My.Computer.Network.Ping(strUrl)
                     sglLastPing = Date.Now.TimeOfDay.TotalSeconds / 60
                 Else
@@ -763,15 +776,14 @@ Public Class Form1
                     fs.Read(send, 0, send.Length)
                 End Using
 
-                ' Errors here are swallowed, so RunWorkerCompleted only sees failures raised
-                ' earlier, such as creating the request or reading the local file.
+                ' Errors here are thrown again, so RunWorkerCompleted reports them.
                 Try
                     Using rs As Stream = FTPReq.GetRequestStream()
                         rs.Write(send, 0, send.Length)
                     End Using
 
                 Catch ex As Exception
-                    ' No feedback from writing.
+                    Throw
                 End Try
             End If
         End If
@@ -836,7 +848,7 @@ Public Class Form1
                     End Using
 
                 Catch ex As Exception
-                    ' No feedback from writing.
+                    Throw
                 End Try
             End If
         End If
@@ -897,7 +909,7 @@ Public Class Form1
                     End Using
 
                 Catch ex As Exception
-                    ' No feedback from writing.
+                    Throw
                 End Try
             End If
         End If
@@ -959,7 +971,7 @@ Public Class Form1
                     End Using
 
                 Catch ex As Exception
-                    ' No feedback from writing.
+                    Throw
                 End Try
             End If
         End If

@@ -4,7 +4,7 @@ Imports System.IO
 Public Class AlertTests
 
     <Fact>
-    Sub ADistressMessageIsSpokenAtMostOnceIn120Seconds()
+    Sub NewDistressMessagesAreSpokenOnceAndAtMostOnceIn120Seconds()
         Dim base = NewBase()
         Msg(base, "261215120000_D_POR_0001_01.txt", "MAYDAY")
         Dim said As New StringWriter()
@@ -19,6 +19,11 @@ Public Class AlertTests
                 Threading.Thread.Sleep(1000)
                 Tick(f)
                 Assert.Contains("MAYDAY RELAY", f.txtAlerts.Text)
+                ' 121 s on, a file of another kind brings no distress message that was not seen.
+                SetField(f, "lngLastAnnc", CLng(Date.Now.TimeOfDay.TotalSeconds) - 121)
+                Msg(base, "261215121000_S_POR_0003_01.txt", "SECURITE")
+                Tick(f)
+                Assert.Contains("SECURITE", f.txtAlerts.Text)
             End Using
         Finally
             System.Console.SetOut(console)

@@ -60,9 +60,18 @@ Module Helpers
     End Sub
 
     ''' <summary>
-    ''' Chooses folder in the Browse dialog: a timer presses OK once the dialog is open.
+    ''' Chooses folder in the Browse dialog.
     ''' </summary>
     Sub Browse(f As Form1, folder As String)
+        PressOk()
+        f.FolderBrowserDialog1.SelectedPath = folder
+        f.cmdBrowse.PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' A timer presses OK once the next dialog or message box is open.
+    ''' </summary>
+    Sub PressOk()
         Dim answer As New Timer() With {.Interval = 300}
         AddHandler answer.Tick, Sub()
                                     Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) o.AcceptButton IsNot Nothing)
@@ -72,8 +81,10 @@ Module Helpers
                                     End If
                                 End Sub
         answer.Start()
-        f.FolderBrowserDialog1.SelectedPath = folder
-        f.cmdBrowse.PerformClick()
+    End Sub
+
+    Sub SetField(target As Object, name As String, value As Object)
+        target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(target, value)
     End Sub
 
     ''' <summary>

@@ -50,6 +50,71 @@ Public Class OwnerTests
     End Sub
 
     <Fact>
+    Sub AfterMidnightTheServerIsPingedAgain()
+        Dim uploaded = Path.Combine(Remote, "inmarsat_distress.txt")
+        File.Delete(uploaded)
+        Dim base = NewBase()
+        Using f = Open(base, ftp:=True)
+            ' The last ping, late the day before, found no server.
+            SetField(f, "sglLastPing", CSng(Date.Now.TimeOfDay.TotalMinutes + 5))
+            Msg(base, "261215120000_D_POR_0001_01.txt", "MAYDAY")
+            Tick(f)
+            Assert.True(WaitFor(Function() File.Exists(uploaded)), f.ToolStripStatusLabel1.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub ARefusedUploadIsReportedAsAnFTPError()
+        Dim base = NewBase()
+        Using f = Open(base, ftp:=True)
+            SetField(f, "strFTPurl", "ftp://alerts.example:1/")
+            Msg(base, "261215120000_D_POR_0001_01.txt", "MAYDAY")
+            Tick(f)
+            Assert.True(WaitFor(Function() f.ToolStripStatusLabel1.Text.StartsWith(" FTP error: ")), f.ToolStripStatusLabel1.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub WhileAWorkerIsBusyANewFolderIsScannedAndItsUploadWaitsForTheNextRebuild()
+        Dim uploaded = Path.Combine(Remote, "inmarsat_distress.txt")
+        Dim base = NewBase()
+        Msg(base, "261215120000_D_POR_0001_01.txt", "MAYDAY")
+        Using f = Open(NewBase(), ftp:=True)
+            Dim gate As New Threading.ManualResetEvent(False)
+            AddHandler f.BackgroundWorker1.DoWork, Sub() gate.WaitOne()
+            f.BackgroundWorker1.RunWorkerAsync("")
+            Browse(f, base)
+            Assert.Equal("Background worker busy", f.ToolStripStatusLabel1.Text)
+            gate.Set()
+            Assert.True(WaitFor(Function() Not f.BackgroundWorker1.IsBusy))
+            File.Delete(uploaded)
+            Msg(base, "log.dat", "")
+            Tick(f)
+            Assert.True(WaitFor(Function() File.Exists(uploaded) AndAlso File.ReadAllText(uploaded).Contains("MAYDAY")))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub AMissingDayFolderStopsTheTimerUntilResumeAuto()
+        ' During minute 0 of the hour the error is let pass.
+        Do While Date.UtcNow.Minute = 0
+            Threading.Thread.Sleep(1000)
+        Loop
+        Dim base = NewBase(withDay:=False)
+        PressOk()
+        Using f = Open(base)
+            Assert.False(f.Timer1.Enabled)
+            Assert.True(f.cmdResumeAuto.Visible)
+            Directory.CreateDirectory(DayDir(base))
+            Msg(base, "261215120000_D_POR_0001_01.txt", "MAYDAY")
+            f.cmdResumeAuto.PerformClick()
+            Assert.True(f.Timer1.Enabled)
+            Tick(f)
+            Assert.Contains("MAYDAY", f.txtAlerts.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Sub ANewBaseFolderPutsNoMessagesIntoTheFourRemoteFiles()
         Dim remoteFiles = {"distress", "sar", "urgency", "safety"}.Select(Function(category) Path.Combine(Remote, "inmarsat_" & category & ".txt"))
         For Each file In remoteFiles

@@ -93,6 +93,12 @@ Public Class ViewerTests
             Assert.True(f.Timer1.Enabled)
             Tick(f)
             Assert.StartsWith("MAYDAY" & vbCrLf & vbCrLf & "POSITION", f.txtAlerts.Text)
+
+            ' A row whose file is gone shows the error.
+            File.Delete(Path.Combine(DayDir(base), Distress))
+            f.DataGridView1.CurrentCell = f.DataGridView1.Rows(0).Cells(1)
+            Raise(f.DataGridView1, "OnCellClick", New DataGridViewCellEventArgs(1, 0))
+            Assert.Contains(Distress, f.ToolStripStatusLabel1.Text)
         End Using
     End Sub
 
