@@ -77,7 +77,7 @@ Module Helpers
                                     Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) o.AcceptButton IsNot Nothing)
                                     If dialog IsNot Nothing Then
                                         answer.Stop()
-                                        CType(dialog.AcceptButton, Button).PerformClick()
+                                        dialog.AcceptButton.PerformClick()
                                     End If
                                 End Sub
         answer.Start()

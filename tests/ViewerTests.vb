@@ -1,7 +1,7 @@
 Imports System.IO
 
 ''' <summary>
-''' One test a job of the viewer, driven through Form1's own controls and handlers.
+''' The viewer's features, driven through Form1's own controls and handlers.
 ''' </summary>
 <Trait("Category", "Viewer")>
 Public Class ViewerTests
