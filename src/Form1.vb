@@ -154,10 +154,8 @@ Public Class Form1
 
     Private Sub initDataGrid()
         Dim i As Integer
-        Dim inCol As Integer
 
         DataGridView1.RowHeadersVisible = False
-        Dim defaultCellStyle As New DataGridViewCellStyle()
         DataGridView1.AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.AllCells
         DataGridView1.ColumnCount = 5
         DataGridView1.RowCount = 1
@@ -181,8 +179,6 @@ Public Class Form1
                         DataGridView1.Columns(i).Width = 100
                 End Select
             Next
-            inCol = DataGridView1.RowCount
-            inCol = DataGridView1.ColumnCount
         Catch ex As Exception
         End Try
         Try
@@ -410,7 +406,7 @@ Public Class Form1
                                         If intCount <= ListBox1.SelectedItem Then
 
                                             intMaxDisplay = intMaxDisplay + 1
-                                            arFileDisplay.Add(Mid(fileName.Name.ToString, 13, intLen - 6))
+                                            arFileDisplay.Add(strFileLine)
                                             If intFoundUrgency > 0 Then
                                                 bFoundUrgency = True
                                                 intUrgCnt = intUrgCnt + 1
@@ -557,7 +553,7 @@ Public Class Form1
     Private Sub addUpdateTime(ByVal strFile As String)
         ' Uses local time, unlike the UTC folder name. Hour 7 and minute 5 give "07:05", and the
         ' date follows as month/day/year.
-        Dim s1 As String = "" & DateTime.Now.Hour.ToString("00") & ":" & DateTime.Now.Minute.ToString("00")
+        Dim s1 As String = DateTime.Now.Hour.ToString("00") & ":" & DateTime.Now.Minute.ToString("00")
         Dim s3 As String = "(Last updated at " & s1 & " Local on " & Format(DateTime.Now.Month, "00") & "/" & Format(DateTime.Now.Day, "00") & "/" & DateTime.Now.Year & ")"
         ' The whole file is read and closed before it is reopened, because a StreamWriter on the
         ' same path truncates it. The caller has just rewritten the file in this rebuild, so each
