@@ -248,9 +248,9 @@ Public Class Form1
         Dim intMon As Integer
         Dim intDay As Integer
         Dim bFoundDistress, bFoundUrgency, bFoundSar, bFoundSafety As Boolean
-        Dim strFileLine As String
+        Dim strFileKey As String
         Dim intDistCnt, intSarCnt, intUrgCnt, intSafeCnt As Integer
-        Dim intFoundDistress, intFoundUrgency, intFoundSar, intFoundSafety, intSAR2, intLen As Integer
+        Dim intFoundDistress, intFoundUrgency, intFoundSar, intFoundSafety, intFoundUSar, intLen As Integer
 
         Dim intNewFileCount, i As Integer
         strYear = Date.UtcNow.Year
@@ -325,16 +325,16 @@ Public Class Form1
                 Dim directoryInfo As New System.IO.DirectoryInfo(strDir)
                 Dim ardirectoryEntries As System.IO.FileInfo() = directoryInfo.GetFiles("*.txt")
                 Array.Sort(ardirectoryEntries, New clsCompareFileInfo())
-                For Each fileName As System.IO.FileInfo In ardirectoryEntries
+                For Each fileEntry As System.IO.FileInfo In ardirectoryEntries
                     Try
                         ' The first cell holds i, and cells 3 and 4 are then set through Rows(i).
                         ' i must therefore equal the number of rows added so far, and it advances
                         ' once per file, also when reading the file fails.
-                        DataGridView1.Rows.Add(New String() {i, fileName.Name.ToString})
-                        DataGridView1.Rows(i).Cells(3).Value = fileName.Length.ToString
-                        DataGridView1.Rows(i).Cells(4).Value = fileName.CreationTime.ToString
+                        DataGridView1.Rows.Add(New String() {i, fileEntry.Name})
+                        DataGridView1.Rows(i).Cells(3).Value = fileEntry.Length.ToString
+                        DataGridView1.Rows(i).Cells(4).Value = fileEntry.CreationTime.ToString
                         Dim strContents As String = ""
-                        Dim myfile As StreamReader = File.OpenText(strDir & fileName.Name.ToString())
+                        Dim myfile As StreamReader = File.OpenText(strDir & fileEntry.Name)
                         strContents = myfile.ReadToEnd()
                         myfile.Close()
                         If strContents.Contains("[Missing") Then
@@ -350,18 +350,18 @@ Public Class Form1
                     i = i + 1
 
                     Try
-                        intFoundUrgency = InStr(fileName.Name.ToString, "_U_")
-                        intFoundDistress = InStr(fileName.Name.ToString, "_D_")
-                        intFoundSar = InStr(fileName.Name.ToString, "S_SAR")
-                        intFoundSafety = InStr(fileName.Name.ToString, "_S_")
+                        intFoundUrgency = InStr(fileEntry.Name, "_U_")
+                        intFoundDistress = InStr(fileEntry.Name, "_D_")
+                        intFoundSar = InStr(fileEntry.Name, "S_SAR")
+                        intFoundSafety = InStr(fileEntry.Name, "_S_")
                         'U_SAR
-                        intSAR2 = InStr(fileName.Name.ToString, "U_SAR")
+                        intFoundUSar = InStr(fileEntry.Name, "U_SAR")
                         ' A name with U_SAR also contains _U_, and one with S_SAR also contains
                         ' _S_. The SAR match therefore clears the urgency or safety flag, and the
                         ' file counts as SAR only. The distress flag is never cleared, so a name
                         ' with both _D_ and a SAR mark counts in both.
-                        If intSAR2 > 0 Then
-                            intFoundSar = intSAR2
+                        If intFoundUSar > 0 Then
+                            intFoundSar = intFoundUSar
                             intFoundUrgency = 0
                         End If
                         If intFoundSar > 0 Then  'now make sure a SAR is not a safety
@@ -379,25 +379,25 @@ Public Class Form1
                             ' takes 21 characters from position 13, that is characters 13 to 33. A
                             ' name shorter than 19 characters gives a negative length, Mid raises,
                             ' and the outer Catch skips the file.
-                            intLen = Len(fileName.Name.ToString) - 13
-                            strFileLine = Mid(fileName.Name.ToString, 13, intLen - 6)
+                            intLen = Len(fileEntry.Name) - 13
+                            strFileKey = Mid(fileEntry.Name, 13, intLen - 6)
                             ' arFileDisplay only holds keys of files that passed the missing
                             ' threshold. A later copy with the same key is therefore still
                             ' considered when an earlier copy had too many missing parts, and the
                             ' sort order decides which copy is kept.
-                            For Each filestring1 As String In arFileDisplay
-                                If filestring1 = strFileLine Then
+                            For Each strShownKey As String In arFileDisplay
+                                If strShownKey = strFileKey Then
                                     bNew = False
                                 End If
                             Next
                             If bNew Then
                                 Try
                                     If intLen > 0 Then
-                                        Dim result As String = strDir & fileName.Name.ToString
-                                        Dim reader3 As New StreamReader(result)
-                                        Dim Linecontents3 As String = reader3.ReadToEnd
-                                        reader3.Close()
-                                        Dim intCount As Integer = fnCountString(Linecontents3, "[Missing Part  ")
+                                        Dim strFilePath As String = strDir & fileEntry.Name
+                                        Dim reader As New StreamReader(strFilePath)
+                                        Dim strMessage As String = reader.ReadToEnd
+                                        reader.Close()
+                                        Dim intCount As Integer = fnCountString(strMessage, "[Missing Part  ")
 
                                         ' SelectedItem is one of the strings "0" to "3" and is
                                         ' converted for the comparison. The threshold is
@@ -406,17 +406,17 @@ Public Class Form1
                                         If intCount <= ListBox1.SelectedItem Then
 
                                             intMaxDisplay = intMaxDisplay + 1
-                                            arFileDisplay.Add(strFileLine)
+                                            arFileDisplay.Add(strFileKey)
                                             If intFoundUrgency > 0 Then
                                                 bFoundUrgency = True
                                                 intUrgCnt = intUrgCnt + 1
                                                 If chkUrgency.Checked Then
-                                                    txtAlerts.AppendText(Linecontents3)
+                                                    txtAlerts.AppendText(strMessage)
                                                     txtAlerts.AppendText(vbCrLf & "+++++++++++++++++++++++++++++++++" & vbCrLf)
                                                 End If
                                                 If bOwner Then
                                                     Using outfile As StreamWriter = File.AppendText("c:/WinSTD-C-demo/FTP/inmarsat_urgency.txt")
-                                                        outfile.WriteLine(Linecontents3)
+                                                        outfile.WriteLine(strMessage)
                                                         outfile.WriteLine("+++++++++++++++++++++++++++++++++")
                                                         outfile.WriteLine()
                                                         outfile.Close()
@@ -427,12 +427,12 @@ Public Class Form1
                                                 bFoundDistress = True
                                                 intDistCnt = intDistCnt + 1
                                                 If chkDistress.Checked Then
-                                                    txtAlerts.AppendText(Linecontents3)
+                                                    txtAlerts.AppendText(strMessage)
                                                     txtAlerts.AppendText(vbCrLf & "+++++++++++++++++++++++++++++++++" & vbCrLf)
                                                 End If
                                                 If bOwner Then
                                                     Using outfile As StreamWriter = File.AppendText("c:/WinSTD-C-demo/FTP/inmarsat_distress.txt")
-                                                        outfile.WriteLine(Linecontents3)
+                                                        outfile.WriteLine(strMessage)
                                                         outfile.WriteLine("+++++++++++++++++++++++++++++++++")
                                                         outfile.WriteLine()
                                                         outfile.Close()
@@ -443,12 +443,12 @@ Public Class Form1
                                                 bFoundSar = True
                                                 intSarCnt = intSarCnt + 1
                                                 If chkSar.Checked Then
-                                                    txtAlerts.AppendText(Linecontents3)
+                                                    txtAlerts.AppendText(strMessage)
                                                     txtAlerts.AppendText(vbCrLf & "+++++++++++++++++++++++++++++++++" & vbCrLf)
                                                 End If
                                                 If bOwner Then
                                                     Using outfile As StreamWriter = File.AppendText("c:/WinSTD-C-demo/FTP/inmarsat_sar.txt")
-                                                        outfile.WriteLine(Linecontents3)
+                                                        outfile.WriteLine(strMessage)
                                                         outfile.WriteLine("+++++++++++++++++++++++++++++++++")
                                                         outfile.WriteLine()
                                                         outfile.Close()
@@ -459,12 +459,12 @@ Public Class Form1
                                                 bFoundSafety = True
                                                 intSafeCnt = intSafeCnt + 1
                                                 If chkSafety.Checked Then
-                                                    txtAlerts.AppendText(Linecontents3)
+                                                    txtAlerts.AppendText(strMessage)
                                                     txtAlerts.AppendText(vbCrLf & "+++++++++++++++++++++++++++++++++" & vbCrLf)
                                                 End If
                                                 If bOwner Then
                                                     Using outfile As StreamWriter = File.AppendText("c:/WinSTD-C-demo/FTP/inmarsat_safety.txt")
-                                                        outfile.WriteLine(Linecontents3)
+                                                        outfile.WriteLine(strMessage)
                                                         outfile.WriteLine("+++++++++++++++++++++++++++++++++")
                                                         outfile.WriteLine()
                                                         outfile.Close()
@@ -511,30 +511,30 @@ Public Class Form1
                             ' upload started that day. A lower count, as after lowering the missing
                             ' threshold, neither uploads nor lowers the stored total.
                             If intDistCnt > intOldDistCnt Then
-                                Dim strxx As String = "c:/WinSTD-C-demo/FTP/inmarsat_distress.txt"
-                                addUpdateTime(strxx)
-                                If doFTP(strxx, "web/inmarsat/inmarsat_distress.txt") Then intOldDistCnt = intDistCnt
+                                Dim strLocalFile As String = "c:/WinSTD-C-demo/FTP/inmarsat_distress.txt"
+                                addUpdateTime(strLocalFile)
+                                If doFTP(strLocalFile, "web/inmarsat/inmarsat_distress.txt") Then intOldDistCnt = intDistCnt
                             End If
                         End If
                         If bFoundSar Then
                             If intSarCnt > intOldSarCnt Then
-                                Dim strxx As String = "c:/WinSTD-C-demo/FTP/inmarsat_sar.txt"
-                                addUpdateTime(strxx)
-                                If doFTP(strxx, "web/inmarsat/inmarsat_sar.txt") Then intOldSarCnt = intSarCnt
+                                Dim strLocalFile As String = "c:/WinSTD-C-demo/FTP/inmarsat_sar.txt"
+                                addUpdateTime(strLocalFile)
+                                If doFTP(strLocalFile, "web/inmarsat/inmarsat_sar.txt") Then intOldSarCnt = intSarCnt
                             End If
                         End If
                         If bFoundUrgency Then
                             If intUrgCnt > intOldUrgCnt Then
-                                Dim strxx As String = "c:/WinSTD-C-demo/FTP/inmarsat_urgency.txt"
-                                addUpdateTime(strxx)
-                                If doFTP(strxx, "web/inmarsat/inmarsat_urgency.txt") Then intOldUrgCnt = intUrgCnt
+                                Dim strLocalFile As String = "c:/WinSTD-C-demo/FTP/inmarsat_urgency.txt"
+                                addUpdateTime(strLocalFile)
+                                If doFTP(strLocalFile, "web/inmarsat/inmarsat_urgency.txt") Then intOldUrgCnt = intUrgCnt
                             End If
                         End If
                         If bFoundSafety Then
                             If intSafeCnt > intOldSafeCnt Then
-                                Dim strxx As String = "c:/WinSTD-C-demo/FTP/inmarsat_safety.txt"
-                                addUpdateTime(strxx)
-                                If doFTP(strxx, "web/inmarsat/inmarsat_safety.txt") Then intOldSafeCnt = intSafeCnt
+                                Dim strLocalFile As String = "c:/WinSTD-C-demo/FTP/inmarsat_safety.txt"
+                                addUpdateTime(strLocalFile)
+                                If doFTP(strLocalFile, "web/inmarsat/inmarsat_safety.txt") Then intOldSafeCnt = intSafeCnt
                             End If
 
                         End If
@@ -553,8 +553,8 @@ Public Class Form1
     Private Sub addUpdateTime(ByVal strFile As String)
         ' Uses local time, unlike the UTC folder name. Hour 7 and minute 5 give "07:05", and the
         ' date follows as month/day/year.
-        Dim s1 As String = DateTime.Now.Hour.ToString("00") & ":" & DateTime.Now.Minute.ToString("00")
-        Dim s3 As String = "(Last updated at " & s1 & " Local on " & Format(DateTime.Now.Month, "00") & "/" & Format(DateTime.Now.Day, "00") & "/" & DateTime.Now.Year & ")"
+        Dim strTime As String = DateTime.Now.Hour.ToString("00") & ":" & DateTime.Now.Minute.ToString("00")
+        Dim strHeader As String = "(Last updated at " & strTime & " Local on " & Format(DateTime.Now.Month, "00") & "/" & Format(DateTime.Now.Day, "00") & "/" & DateTime.Now.Year & ")"
         ' The whole file is read and closed before it is reopened, because a StreamWriter on the
         ' same path truncates it. The caller has just rewritten the file in this rebuild, so each
         ' upload carries one header line.
@@ -563,7 +563,7 @@ Public Class Form1
         line = sr.ReadToEnd()
         sr.Close()
         If bOwner Then
-            line = s3 & Environment.NewLine & line
+            line = strHeader & Environment.NewLine & line
             Dim sw As StreamWriter = New StreamWriter(strFile)
             sw.Write(line)
             sw.Close()
@@ -624,8 +624,8 @@ Public Class Form1
             ' The timer stays off so a tick does not replace the shown message. cmdResumeAuto_Click
             ' turns it back on.
             Timer1.Enabled = False
-            Dim result As String = strDir & fileName
-            Dim reader As New StreamReader(result)
+            Dim strFilePath As String = strDir & fileName
+            Dim reader As New StreamReader(strFilePath)
             Do
                 Linecontents = reader.ReadLine
                 ' In VB, comparing a String to Nothing with = is also true for an empty string, so
@@ -657,7 +657,7 @@ Public Class Form1
     ''' Starts the upload of strFileIn and returns True, or returns False when none started.
     ''' </summary>
     Public Function doFTP(ByVal strFileIn As String, ByVal strFileDest As String) As Boolean
-        Dim strReturn As String
+        Dim strArgument As String
         doFTP = False
         If bOwner Then
             If My.Computer.Network.IsAvailable Then
@@ -666,22 +666,22 @@ Public Class Form1
                 bServerAlive = fnPingPoll(strPingTarget)
             End If
             If bServerAlive Then
-                strReturn = strFileIn & "," & strFTPurl & strFileDest
+                strArgument = strFileIn & "," & strFTPurl & strFileDest
                 Try
                     ' The worker is chosen by the local path: "distress", "_sar", "urgency" or
                     ' "safety". Each category has its own worker, so different categories can
                     ' upload together. A path matching none of them starts nothing.
                     If strFileIn.Contains("distress") Then
-                        BackgroundWorker1.RunWorkerAsync(strReturn)
+                        BackgroundWorker1.RunWorkerAsync(strArgument)
                     End If
                     If strFileIn.Contains("_sar") Then
-                        BackgroundWorker2.RunWorkerAsync(strReturn)
+                        BackgroundWorker2.RunWorkerAsync(strArgument)
                     End If
                     If strFileIn.Contains("urgency") Then
-                        BackgroundWorker3.RunWorkerAsync(strReturn)
+                        BackgroundWorker3.RunWorkerAsync(strArgument)
                     End If
                     If strFileIn.Contains("safety") Then
-                        BackgroundWorker4.RunWorkerAsync(strReturn)
+                        BackgroundWorker4.RunWorkerAsync(strArgument)
                     End If
                     doFTP = True
                 Catch ex As Exception
@@ -699,12 +699,12 @@ Public Class Form1
         ' try a ping poll
         bServerAlive = True
 
-        Dim intChars As Integer
+        Dim intPos As Integer
         Dim sglTime As Single
         If bOwner Then
             Try
-                intChars = strUrl.IndexOf("ftp://")
-                If intChars > -1 Then
+                intPos = strUrl.IndexOf("ftp://")
+                If intPos > -1 Then
                     strUrl = strUrl.Substring(6)
                 End If
                 ' Minutes since local midnight. A ping is sent at most once a minute, and
@@ -785,16 +785,16 @@ Public Class Form1
         End If
     End Sub
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
-        Dim strTime1 As String = System.DateTime.Now.TimeOfDay.ToString
+        Dim strTimeOfDay As String = System.DateTime.Now.TimeOfDay.ToString
         Try
             If Not e.Error Is Nothing Then
-                Dim inte As Integer
+                Dim intPos As Integer
                 ' 150 is the FTP preliminary reply that opens the data connection, and an error
                 ' whose text contains it leaves the label unchanged. RunWorkerCompleted runs on
                 ' the UI thread, so the label is set directly.
-                inte = e.Error.Message.IndexOf("150")
-                If inte = -1 Then
-                    ToolStripStatusLabel1.Text = " FTP error: " & e.Error.Message & " " & strTime1
+                intPos = e.Error.Message.IndexOf("150")
+                If intPos = -1 Then
+                    ToolStripStatusLabel1.Text = " FTP error: " & e.Error.Message & " " & strTimeOfDay
                 End If
             Else
                 Dim strTime As String = DateTime.Now.Hour.ToString("00") & ":" & DateTime.Now.Minute.ToString("00")
@@ -850,13 +850,13 @@ Public Class Form1
         End If
     End Sub
     Private Sub BackgroundWorker2_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker2.RunWorkerCompleted
-        Dim strTime1 As String = System.DateTime.Now.TimeOfDay.ToString
+        Dim strTimeOfDay As String = System.DateTime.Now.TimeOfDay.ToString
         Try
             If Not e.Error Is Nothing Then
-                Dim inte As Integer
-                inte = e.Error.Message.IndexOf("150")
-                If inte = -1 Then
-                    ToolStripStatusLabel2.Text = "SAR FTP error: " & e.Error.Message & " " & strTime1
+                Dim intPos As Integer
+                intPos = e.Error.Message.IndexOf("150")
+                If intPos = -1 Then
+                    ToolStripStatusLabel2.Text = "SAR FTP error: " & e.Error.Message & " " & strTimeOfDay
                 End If
             Else
                 Dim strTime As String = DateTime.Now.Hour.ToString("00") & ":" & DateTime.Now.Minute.ToString("00")
@@ -911,13 +911,13 @@ Public Class Form1
         End If
     End Sub
     Private Sub BackgroundWorker3_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker3.RunWorkerCompleted
-        Dim strTime1 As String = System.DateTime.Now.TimeOfDay.ToString
+        Dim strTimeOfDay As String = System.DateTime.Now.TimeOfDay.ToString
         Try
             If Not e.Error Is Nothing Then
-                Dim inte As Integer
-                inte = e.Error.Message.IndexOf("150")
-                If inte = -1 Then
-                    ToolStripStatusLabel3.Text = "Urgency FTP error: " & e.Error.Message & " " & strTime1
+                Dim intPos As Integer
+                intPos = e.Error.Message.IndexOf("150")
+                If intPos = -1 Then
+                    ToolStripStatusLabel3.Text = "Urgency FTP error: " & e.Error.Message & " " & strTimeOfDay
                 End If
             Else
                 Dim strTime As String = DateTime.Now.Hour.ToString("00") & ":" & DateTime.Now.Minute.ToString("00")
@@ -973,13 +973,13 @@ Public Class Form1
         End If
     End Sub
     Private Sub BackgroundWorker4_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker4.RunWorkerCompleted
-        Dim strTime1 As String = System.DateTime.Now.TimeOfDay.ToString
+        Dim strTimeOfDay As String = System.DateTime.Now.TimeOfDay.ToString
         Try
             If Not e.Error Is Nothing Then
-                Dim inte As Integer
-                inte = e.Error.Message.IndexOf("150")
-                If inte = -1 Then
-                    ToolStripStatusLabel4.Text = "Saftey FTP error: " & e.Error.Message & " " & strTime1
+                Dim intPos As Integer
+                intPos = e.Error.Message.IndexOf("150")
+                If intPos = -1 Then
+                    ToolStripStatusLabel4.Text = "Saftey FTP error: " & e.Error.Message & " " & strTimeOfDay
                 End If
             Else
                 Dim strTime As String = Date.Now.Hour.ToString("00") & ":" & Date.Now.Minute.ToString("00")
